@@ -160,28 +160,26 @@ Public Class Form1Tests
         Assert.Equal(bytes, Rom())
     End Sub
 
-    <Fact>
-    Sub MultiplexFileIsWrittenAt1000And1020()
+    ' Lines of fields numbered 0, 1, 2 ... land as those bytes from the first address on.
+    Private Sub AssertFileLands(load As String, write As String, extension As String, lines As Integer, fields As Integer, first As Integer)
         Start(Filled(255))
         ConnectAndPermit()
-        LoadFile("Button7", ".da2", Enumerable.Range(0, 2).Select(
-                 Function(line) Enumerable.Range(0, 20).Select(Function(n) 20 * line + n).ToArray()))
-        Click("Button8")
+        LoadFile(load, extension, Enumerable.Range(0, lines).Select(
+                 Function(line) Enumerable.Range(0, fields).Select(Function(n) fields * line + n).ToArray()))
+        Click(write)
         Dim bytes = Rom()
-        Assert.Equal(Enumerable.Range(0, 40).Select(Function(v) CByte(v)), bytes.Skip(1000).Take(40))
-        Assert.Equal(255, bytes(1040))
+        Assert.Equal(Enumerable.Range(0, lines * fields).Select(Function(v) CByte(v)), bytes.Skip(first).Take(lines * fields))
+        Assert.Equal(255, bytes(first + lines * fields))
+    End Sub
+
+    <Fact>
+    Sub MultiplexFileIsWrittenAt1000And1020()
+        AssertFileLands("Button7", "Button8", ".da2", 2, 20, 1000)
     End Sub
 
     <Fact>
     Sub DirectionFileIsWrittenAt1500To1590()
-        Start(Filled(255))
-        ConnectAndPermit()
-        LoadFile("Button9", ".da3", Enumerable.Range(0, 10).Select(
-                 Function(line) Enumerable.Range(0, 10).Select(Function(n) 10 * line + n).ToArray()))
-        Click("Button11")
-        Dim bytes = Rom()
-        Assert.Equal(Enumerable.Range(0, 100).Select(Function(v) CByte(v)), bytes.Skip(1500).Take(100))
-        Assert.Equal(255, bytes(1600))
+        AssertFileLands("Button9", "Button11", ".da3", 10, 10, 1500)
     End Sub
 
     ' Mono never raises DataReceived, so the test raises it as the framework would.
