@@ -37,9 +37,13 @@ Public Class Form1Tests
         CType(Ctl(name), Button).PerformClick()
     End Sub
 
-    Private Sub ConnectAndPermit()
+    Private Sub Connect()
         CType(Ctl("ListBox1"), ListBox).SelectedItem = Link
         Click("Button1")
+    End Sub
+
+    Private Sub ConnectAndPermit()
+        Connect()
         Click("Button3")
     End Sub
 
@@ -99,8 +103,7 @@ Public Class Form1Tests
         Assert.Equal("error", box)
         Assert.Equal(before, Ctl("Button1").BackColor)
 
-        CType(Ctl("ListBox1"), ListBox).SelectedItem = Link
-        Click("Button1")
+        Connect()
         Assert.Equal(Color.GreenYellow, Ctl("Button1").BackColor)
         Assert.True(Port().IsOpen)
     End Sub
@@ -117,8 +120,7 @@ Public Class Form1Tests
     <Fact>
     Sub EraseAllWorksOnlyAfterPermit()
         Start(Filled(0))
-        CType(Ctl("ListBox1"), ListBox).SelectedItem = Link
-        Click("Button1")
+        Connect()
         Click("Button10")
         Assert.Equal(Filled(0), Rom())
         Click("Button3")
