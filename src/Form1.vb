@@ -16,6 +16,8 @@ Public Class Form1
     Dim Linecount2 As Integer
     Dim Linecount3 As Integer
     Dim ofd As New OpenFileDialog()
+    ' True while a write pauses for DoEvents, so the erase, write and load buttons do nothing then.
+    Dim Writing As Boolean
 
     Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' 起動時の処理
@@ -69,6 +71,7 @@ Public Class Form1
 
     End Sub
     Private Sub Button10_Click(sender As System.Object, e As System.EventArgs) Handles Button10.Click
+        If Writing Then Exit Sub
         ' 送信
         If SerialPort1.IsOpen Then
             ' A single "F" byte sent for the erase-all button.
@@ -106,6 +109,7 @@ Public Class Form1
     ''' Writes the 16-byte ASCII name "JOYSTIC TWIN 100" at addresses 10 to 25.
     ''' </summary>
     Private Sub Button4_Click(sender As System.Object, e As System.EventArgs) Handles Button4.Click
+        If Writing Then Exit Sub
         '識別記号書き込み
         Call AddrSet(10)
         WriteData(0) = &H4A 'J
@@ -171,7 +175,9 @@ Public Class Form1
                     SerialPort1.Write(SendData, 0, 4)
                 End If
                 System.Threading.Thread.Sleep(50)
+                Writing = True
                 System.Windows.Forms.Application.DoEvents()
+                Writing = False
                 SendData(0) = &H49
                 If SerialPort1.IsOpen Then
                     SerialPort1.Write(SendData, 0, 1)
@@ -181,6 +187,7 @@ Public Class Form1
     End Sub
 
     Private Sub Button5_Click(sender As System.Object, e As System.EventArgs) Handles Button5.Click
+        If Writing Then Exit Sub
         ofd.Filter = "(*.da1)|*.da1"
         If ofd.ShowDialog() = DialogResult.OK Then
             Console.WriteLine(ofd.FileName)
@@ -206,6 +213,7 @@ Public Class Form1
     End Sub
  
     Private Sub Button7_Click(sender As System.Object, e As System.EventArgs) Handles Button7.Click
+        If Writing Then Exit Sub
         ofd.Filter = "(*.da2)|*.da2"
         If ofd.ShowDialog() = DialogResult.OK Then
             Console.WriteLine(ofd.FileName)
@@ -229,6 +237,7 @@ Public Class Form1
     End Sub
 
     Private Sub Button6_Click(sender As System.Object, e As System.EventArgs) Handles Button6.Click
+        If Writing Then Exit Sub
         Dim cnt1 As Integer
         Dim cnt2 As Integer
         Dim chrdata As String
@@ -270,16 +279,19 @@ Public Class Form1
     End Sub
     ''' <summary>
     ''' The pause spaces out commands to the device. DoEvents lets queued replies reach TextBox1
-    ''' during a long write, and it also lets other buttons run.
+    ''' during a long write; Writing keeps another write or load from starting in it.
     ''' </summary>
     Private Sub Wait_time()
 
         System.Threading.Thread.Sleep(50)
+        Writing = True
         System.Windows.Forms.Application.DoEvents()
+        Writing = False
 
     End Sub
 
     Private Sub Button8_Click(sender As System.Object, e As System.EventArgs) Handles Button8.Click
+        If Writing Then Exit Sub
         Dim cnt1 As Integer
         Dim cnt2 As Integer
         Dim chrdata As String
@@ -315,6 +327,7 @@ Public Class Form1
     End Sub
  
     Private Sub Button9_Click(sender As System.Object, e As System.EventArgs) Handles Button9.Click
+        If Writing Then Exit Sub
         ofd.Filter = "(*.da3)|*.da3"
         If ofd.ShowDialog() = DialogResult.OK Then
             Console.WriteLine(ofd.FileName)
@@ -337,6 +350,7 @@ Public Class Form1
     End Sub
 
     Private Sub Button11_Click(sender As System.Object, e As System.EventArgs) Handles Button11.Click
+        If Writing Then Exit Sub
         Dim cnt1 As Integer
         Dim cnt2 As Integer
         Dim chrdata As String
