@@ -174,10 +174,7 @@ Public Class Form1
                 If SerialPort1.IsOpen Then
                     SerialPort1.Write(SendData, 0, 4)
                 End If
-                System.Threading.Thread.Sleep(50)
-                Writing = True
-                System.Windows.Forms.Application.DoEvents()
-                Writing = False
+                Call Wait_time()
                 SendData(0) = &H49
                 If SerialPort1.IsOpen Then
                     SerialPort1.Write(SendData, 0, 1)
