@@ -192,9 +192,6 @@ Public Class Form1
             Exit Sub
         End If
         Dim sr As New StreamReader(ofd.FileName, System.Text.Encoding.Default)
-        Dim str As String
-
-        str = String.Empty
         For count As Integer = 1 To 21
             DataCode1(count) = ""
         Next
@@ -218,9 +215,6 @@ Public Class Form1
             Exit Sub
         End If
         Dim sr As New StreamReader(ofd.FileName, System.Text.Encoding.Default)
-        Dim str As String
-
-        str = String.Empty
         For count As Integer = 1 To 2
             DataCode2(count) = ""
         Next
@@ -332,9 +326,6 @@ Public Class Form1
             Exit Sub
         End If
         Dim sr As New StreamReader(ofd.FileName, System.Text.Encoding.Default)
-        Dim str As String
-
-        str = String.Empty
         For count As Integer = 1 To 10
             DataCode3(count) = ""
         Next
